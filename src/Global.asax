@@ -1,0 +1,1 @@
+<%@ Application Inherits="_global_asax" %>
