@@ -79,9 +79,7 @@ Partial Public Class webcomponent_blazor_blazoraspx_aspx
     End Function
 
     Public Sub __DataBind__control6(ByVal sender As Object, ByVal e As System.EventArgs)
-        Dim container As EnsinoBasico.BlazorASPX
         Dim literal As System.Web.UI.DataBoundLiteralControl = CType(sender, System.Web.UI.DataBoundLiteralControl)
-        container = CType(literal.BindingContainer, EnsinoBasico.BlazorASPX)
         literal.SetDataBoundString(0, System.Convert.ToString(Url, System.Globalization.CultureInfo.CurrentCulture))
     End Sub
 
