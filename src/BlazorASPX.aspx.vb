@@ -46,16 +46,11 @@ Partial Public Class webcomponent_blazor_blazoraspx_aspx
     <System.Diagnostics.DebuggerNonUserCode()>
     Private Function __BuildControl__control2() As System.Web.UI.HtmlControls.HtmlHead
         Dim head As System.Web.UI.HtmlControls.HtmlHead = New System.Web.UI.HtmlControls.HtmlHead("head")
-        Dim charsetMeta As System.Web.UI.HtmlControls.HtmlMeta = Me.__BuildControl__control3()
-        Dim title As System.Web.UI.HtmlControls.HtmlTitle
-        Dim viewportMeta As System.Web.UI.HtmlControls.HtmlMeta
         Dim parser As System.Web.UI.IParserAccessor = head
-        parser.AddParsedSubObject(charsetMeta)
-        title = Me.__BuildControl__control4()
-        parser.AddParsedSubObject(title)
+        parser.AddParsedSubObject(Me.__BuildControl__control3())
+        parser.AddParsedSubObject(Me.__BuildControl__control4())
         parser.AddParsedSubObject(New System.Web.UI.LiteralControl(vbCrLf & "    " & vbCrLf & "    <!-- Tell the browser to be responsive to screen width -->" & vbCrLf & "    "))
-        viewportMeta = Me.__BuildControl__control5()
-        parser.AddParsedSubObject(viewportMeta)
+        parser.AddParsedSubObject(Me.__BuildControl__control5())
         ' The skin script defines VWG.Events, which the message script at the end of the body
         ' calls. The 100% heights, with overflow hidden on the body, let the frame fill the window
         ' without scrollbars.
@@ -86,12 +81,9 @@ Partial Public Class webcomponent_blazor_blazoraspx_aspx
     <System.Diagnostics.DebuggerNonUserCode()>
     Private Sub __BuildControlTree(ByVal __ctrl As webcomponent_blazor_blazoraspx_aspx)
         Me.InitializeCulture()
-        Dim head As System.Web.UI.HtmlControls.HtmlHead = Me.__BuildControl__control2()
-        Dim body As System.Web.UI.DataBoundLiteralControl
         Dim parser As System.Web.UI.IParserAccessor = __ctrl
-        parser.AddParsedSubObject(head)
-        body = Me.__BuildControl__control6()
-        parser.AddParsedSubObject(body)
+        parser.AddParsedSubObject(Me.__BuildControl__control2())
+        parser.AddParsedSubObject(Me.__BuildControl__control6())
         ' From here on, the page renders only through __Render__control1, not through the default
         ' rendering of its child controls.
         __ctrl.SetRenderMethodDelegate(New System.Web.UI.RenderMethod(AddressOf Me.__Render__control1))
